@@ -375,8 +375,8 @@ L1:
 #Region "Program Type"
 
     Public Function ProgramTypeToStrArr(ByRef iUtilityID As Short) As String()
-        ' Two slots, so each utility is expected to have at most two program types.
-        Dim sProgTypes(1) As String
+        ' Three slots, so each utility is expected to have at most three program types.
+        Dim sProgTypes(2) As String
         Dim rsTemp As Recordset
         Dim count As Short
 
@@ -696,7 +696,7 @@ L1:
                         ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
                         ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_GENERAL))
                     End If
-                Case MeasureType.TYPE_ECM
+                Case MeasureType.TYPE_ECM_CONDENSOR_FAN
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_GENERAL))
                 Case MeasureType.TYPE_DAIRY_PUMP
@@ -743,7 +743,7 @@ L1:
                 Case MeasureType.TYPE_STEAM_TRAP
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_GENERAL))
-                Case MeasureType.TYPE_COOL_TOWER_SYSTEMS
+                Case MeasureType.TYPE_COOLING_TOWER_VSD
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_GENERAL))
             End Select
@@ -1094,11 +1094,11 @@ L1:
         Select Case iLevel
             Case SubmittalLevel.SUBMIT_NONE
                 SubmitLevelName = ""
-            Case SubmittalLevel.SUBMIT_APPLICATION
+            Case SubmittalLevel.SUBMIT_APP
                 SubmitLevelName = "Application"
-            Case SubmittalLevel.SUBMIT_INSTALLATION
+            Case SubmittalLevel.SUBMIT_INSTALL
                 SubmitLevelName = "Installation"
-            Case SubmittalLevel.SUBMIT_OPERATING
+            Case SubmittalLevel.SUBMIT_1YEAR
                 SubmitLevelName = "Operating"
         End Select
 

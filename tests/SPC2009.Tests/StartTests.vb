@@ -13,4 +13,72 @@ Public Class StartTests
         Assert.EndsWith("Docs\DB\", sDBDir)
     End Sub
 
+    <Fact>
+    Public Sub UpgradeBringsOldDatabaseLevelAndKeepsSettings()
+        FreshStart()
+        Final2009.Execute("UPDATE Messages SET Message='8.1.0' WHERE Code='DatabaseVersion'")
+        Final2009.Execute("UPDATE Messages SET Message='2' WHERE Code='DefaultUtility'")
+        Final2009.Execute("ALTER TABLE Project DROP COLUMN SepProject")
+        Final2009.Execute("DROP TABLE Sponsor")
+        Final2009.Execute("INSERT INTO Project (ID, Name, ProgramTypeID) VALUES (7, 'Old', 3)")
+        CloseDatabases()
+
+        InitGlobalVars()
+
+        Assert.Equal(LookupStringField("Message", "Messages", "Code='DatabaseVersion'", "", Working2009), LookupStringField("Message", "Messages", "Code='DatabaseVersion'", "", Final2009))
+        Assert.Equal(Utility.ALMELOR, iDefaultUtility)
+        Assert.Equal(3, LookupIntegerField("IncentiveProgramID", "Project", "ID=7", -1, Final2009))
+        Assert.Equal("", LookupStringField("SepProject", "Project", "ID=7", "missing", Final2009))
+        Assert.Equal(0, CountRecords(Final2009.Execute("SELECT Name FROM Sponsor")))
+    End Sub
+
+    <Fact>
+    Public Sub SettingsSurviveSaveAndStart()
+        FreshStart()
+        iDefaultUtility = Utility.BELRAVEL
+        iDefaultProgramType = ProgramType.BELRAVEL_COMMUNITY
+        iDefaultIncentiveProgram = IncentiveProgram.BELRAVEL_COMMUNITY_BREA
+        bDoNotAskStartupQuestions = True
+        iMainPlacement.showCmd = 1
+        iMainPlacement.rcNormalPosition.right = 640
+        SaveGlobalVars()
+        iDefaultUtility = Utility.UNKNOWN
+        bDoNotAskStartupQuestions = False
+        iMainPlacement = Nothing
+        CloseDatabases()
+
+        InitGlobalVars()
+
+        Assert.Equal(Utility.BELRAVEL, iDefaultUtility)
+        Assert.Equal(ProgramType.BELRAVEL_COMMUNITY, iDefaultProgramType)
+        Assert.Equal(IncentiveProgram.BELRAVEL_COMMUNITY_BREA, iDefaultIncentiveProgram)
+        Assert.True(bDoNotAskStartupQuestions)
+        Assert.False(bRestarting)
+        Assert.Equal(1, iMainPlacement.showCmd)
+        Assert.Equal(640, iMainPlacement.rcNormalPosition.right)
+        Assert.Equal(44, iMainPlacement.length)
+
+        SetStringField("Message", "Messages", "Code='ScreenPlacement'", "not a placement", Final2009)
+        CloseDatabases()
+        InitGlobalVars()
+        Assert.Equal(-1, iMainPlacement.showCmd)
+    End Sub
+
+    <Fact>
+    Public Sub LookupFallsBackToDefault()
+        FreshStart()
+        Assert.Equal("none", LookupStringField("Name", "Project", "ID=99", "none"))
+        Assert.Equal(-1, LookupIntegerField("ID", "BuildingType", "Name='Nowhere'", -1))
+        Assert.Equal(1.5, LookupFloatField("SavedKWh", "Measure", "ID=99", 1.5))
+    End Sub
+
+    <Fact>
+    Public Sub OverLimitValueIsCappedWithMessage()
+        Dim shown = AnswerNextDialog("OK")
+        Dim hours As Object = 30
+        Assert.False(Utils.SafeMaxDateTime(Utils.DateTimeType.HOURPERDAY, hours))
+        Assert.Equal(24, hours)
+        Assert.Contains("Hours/Day can't be greater than 24", shown())
+    End Sub
+
 End Class

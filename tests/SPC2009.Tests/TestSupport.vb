@@ -62,8 +62,14 @@ Public Module TestSupport
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' The texts of the form and its controls; Mono's message box keeps its message in a field.
+    ''' </summary>
     Private Function AllText(ByVal parent As Control) As String
         Dim s As String = parent.Text
+        For Each fi As Reflection.FieldInfo In parent.GetType.GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            If fi.FieldType Is GetType(String) Then s &= vbLf & CStr(fi.GetValue(parent))
+        Next
         For Each c As Control In parent.Controls
             s &= vbLf & AllText(c)
         Next

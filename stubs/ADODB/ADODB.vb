@@ -33,17 +33,18 @@ Namespace ADODB
             If sFile Is Nothing Then Throw New FileNotFoundException("Could not find file '" & sPath & "'.")
             Dim sSQL As String = "SELECT count(*) FROM sqlite_master"
             If InStr(ConnectionString, "Share Deny", CompareMethod.Text) > 0 Then sSQL = "PRAGMA locking_mode=EXCLUSIVE; BEGIN EXCLUSIVE; COMMIT; " & sSQL
-            db = New SqliteConnection("Data Source=" & sFile & ";Default Timeout=0")
-            db.Open()
+            Dim conn As New SqliteConnection("Data Source=" & sFile & ";Default Timeout=0")
             Try
-                Using cmd As SqliteCommand = db.CreateCommand()
+                conn.Open()
+                Using cmd As SqliteCommand = conn.CreateCommand()
                     cmd.CommandText = sSQL
                     cmd.ExecuteNonQuery()
                 End Using
             Catch
-                Close()
+                conn.Dispose()
                 Throw
             End Try
+            db = conn
         End Sub
 
         Public Sub Close()

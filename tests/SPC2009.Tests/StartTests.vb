@@ -81,4 +81,26 @@ Public Class StartTests
         Assert.Contains("Hours/Day can't be greater than 24", shown())
     End Sub
 
+    ''' <summary>
+    ''' A second copy of the program finds spc2009.mdb held by this one: it shows its messages
+    ''' (answered with Return through xdotool) and ends instead of opening its main window.
+    ''' </summary>
+    <Fact>
+    Public Sub SecondCopyCannotOpenDatabaseAndEnds()
+        FreshStart()
+        Dim program As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("mono", "SPC2009.exe") With {
+            .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory, .UseShellExecute = False})
+        Dim iMessages As Integer = 0
+        For i As Integer = 1 To 5
+            If program.WaitForExit(500) Then Exit For
+            Dim xdo As Diagnostics.Process = Diagnostics.Process.Start("bash", "-c ""xdotool search --sync --onlyvisible --name '^OK$' && xdotool key Return""")
+            If xdo.WaitForExit(20000) Then iMessages += 1 Else xdo.Kill()
+        Next
+        Dim bEnded As Boolean = program.WaitForExit(5000)
+        If Not bEnded Then program.Kill()
+        Assert.True(bEnded)
+        Assert.InRange(iMessages, 1, 4)
+        Assert.Equal(ADODB.ObjectStateEnum.adStateOpen, Final2009.State)
+    End Sub
+
 End Class

@@ -9,7 +9,6 @@ Namespace ADODB
 
     Public Enum SchemaEnum
         adSchemaColumns = 4
-        adSchemaTables = 20
     End Enum
 
     Public Class Connection
@@ -56,12 +55,11 @@ Namespace ADODB
             Return Run(CommandText, Nothing)
         End Function
 
+        ''' <summary>The columns of every table, in order, with their ADO data type numbers.</summary>
         Public Function OpenSchema(ByVal Schema As SchemaEnum) As Recordset
-            Dim sFrom As String = " FROM sqlite_master m WHERE m.type='table' AND m.name NOT LIKE 'sqlite%'"
-            If Schema = SchemaEnum.adSchemaTables Then Return Run("SELECT m.name AS TABLE_NAME, 'TABLE' AS TABLE_TYPE" & sFrom & " ORDER BY m.name", Nothing)
             Return Run("SELECT m.name AS TABLE_NAME, p.name AS COLUMN_NAME, CASE upper(p.type) WHEN 'INTEGER' THEN 3 WHEN 'REAL' THEN 5 " & _
-                "WHEN 'BOOLEAN' THEN 11 WHEN 'DATETIME' THEN 7 ELSE 202 END AS DATA_TYPE, p.cid + 1 AS ORDINAL_POSITION" & _
-                sFrom.Replace(" WHERE", ", pragma_table_info(m.name) p WHERE") & " ORDER BY m.name, p.cid", Nothing)
+                "WHEN 'BOOLEAN' THEN 11 WHEN 'DATETIME' THEN 7 ELSE 202 END AS DATA_TYPE " & _
+                "FROM sqlite_master m, pragma_table_info(m.name) p WHERE m.type='table' AND m.name NOT LIKE 'sqlite%' ORDER BY m.name, p.cid", Nothing)
         End Function
 
         ''' <summary>

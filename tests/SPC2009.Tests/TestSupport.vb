@@ -32,24 +32,34 @@ Public Module TestSupport
     End Sub
 
     ''' <summary>
-    ''' Clicks the button captioned sButton on the next dialog that opens on this thread, and
-    ''' returns the text that the dialog showed.
+    ''' Once a shown form matches, answer is called with it, from a timer on this thread, so it also
+    ''' reaches a modal dialog that the code under test opens.
     ''' </summary>
-    Public Function AnswerNextDialog(ByVal sButton As String) As Func(Of String)
-        Dim sShown As String = Nothing
+    Public Sub WhenShown(ByVal match As Func(Of Form, Boolean), ByVal answer As Action(Of Form))
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms
-                                       Dim b As Button = FindButton(f, sButton)
-                                       If b IsNot Nothing Then
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                       If f.Visible AndAlso match(f) Then
                                            timer.Stop()
-                                           sShown = AllText(f)
-                                           b.PerformClick()
+                                           answer(f)
                                            Exit For
                                        End If
                                    Next
                                End Sub
         timer.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Clicks the button captioned sButton on the next dialog that opens on this thread, and
+    ''' returns the text that the dialog showed.
+    ''' </summary>
+    Public Function AnswerNextDialog(ByVal sButton As String) As Func(Of String)
+        Dim sShown As String = Nothing
+        WhenShown(Function(f) FindButton(f, sButton) IsNot Nothing,
+                  Sub(f)
+                      sShown = AllText(f)
+                      FindButton(f, sButton).PerformClick()
+                  End Sub)
         Return Function() sShown
     End Function
 

@@ -273,6 +273,30 @@ Public Class FormTests
     End Sub
 
     <Fact>
+    Public Sub FileNameCharacterChecks()
+        Assert.False(bMyBadChars("C:\Projects\Plant 1.mdb"))
+        Assert.True(bMyBadChars("C:\Projects\a:b.mdb"))
+        Assert.True(bMyBadChars("Plant|1"))
+        Assert.False(bHasIllegalChars("Plant 1.mdb"))
+        Assert.True(bHasIllegalChars("Projects\Plant.mdb"))
+        Assert.True(bHasIllegalChars("C:Plant"))
+    End Sub
+
+    <Fact>
+    Public Sub ProjectTypeNamesAndValidity()
+        iProjType = ProjectType.PROJECT_LARGE
+        iProjectYear = 2002
+        Assert.Equal("Large Customer", getProjectTypeToStr())
+        iProjectYear = 2009
+        Assert.Equal(">=500 kW or 250,000 therms/year", getProjectTypeToStrFull())
+        Assert.True(bIsValidProjectType())
+        Assert.True(bIsValidProjectType(ProjectType.PROJECT_SMALL))
+        iProjType = ProjectType.PROJECT_NONE
+        Assert.False(bIsValidProjectType())
+        Assert.Equal("Unknown", getProjectTypeToStr())
+    End Sub
+
+    <Fact>
     Public Sub ProjectSizePromptReturnsChoice()
         FreshStart()
         iProjectYear = 2009

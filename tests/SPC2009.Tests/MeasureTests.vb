@@ -155,6 +155,19 @@ Public Class MeasureTests
     End Sub
 
     <Fact>
+    Public Sub CalculatorMeasuresAndCalcMethodList()
+        FreshStart()
+        Final2009.Execute("INSERT INTO Measure (ID, Name, MeasureTypeID) VALUES (1, 'Lamps', 1), (2, 'Measure', 2), (3, ' ', 3), (4, 'Chiller', 16)")
+        Final2009.Execute("INSERT INTO ProjectMeasure (ProjectID, MeasureID) VALUES (0, 1), (0, 2), (0, 3), (0, 4)")
+        Assert.Equal("Lamps - Lighting|Chiller - Chiller VSD", Join(CalcMeasureToStrArr(), "|"))
+        iDefaultUtility = Utility.BELRAVEL
+        Assert.Equal("Estimation Software (SPC)|Engineering Calculations (SPC)|Itemized (Express Efficiency)", Join(CalcMethodStrArr(Utility.BELRAVEL, EndUseType.LIGHTING), "|"))
+        iAppState = ApplicationState.APP_CALC
+        Assert.Equal("Estimation Software (SPC)", Join(CalcMethodStrArr(Utility.JALNORIA, EndUseType.LIGHTING), "|"))
+        Assert.Equal("Itemized (Express Efficiency)", Join(CalcMethodStrArr(Utility.BELRAVEL, EndUseType.PEAK_LIGHTING), "|"))
+    End Sub
+
+    <Fact>
     Public Sub EndUseTextRoundTrip()
         FreshStart()
         iDefaultProgramType = ProgramType.BELRAVEL_SPC

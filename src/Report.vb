@@ -8,7 +8,6 @@ Module Report
     ''' as HTML.
     ''' </summary>
     Public Sub GenerateReport(ByVal sFile As String, ByVal iProjID As Short, ByVal iAppState As ApplicationState)
-        Dim cmd As New ADODB.Command
         Dim rs As ADODB.Recordset
         Dim sb As New System.Text.StringBuilder
         Dim sProgram As String
@@ -20,17 +19,12 @@ Module Report
             sProgram = CurrentProgramName()
         End If
 
-        cmd.ActiveConnection = WorkingDatabase
-        cmd.CommandText = "SELECT Name FROM Project WHERE ID=?"
-        rs = cmd.Execute(, New Object() {iProjID})
         sb.Append("<html><body><h2>" & System.Net.WebUtility.HtmlEncode(sProgram) & "</h2>")
-        sb.Append("<p>Project: " & System.Net.WebUtility.HtmlEncode(SafeCStr(rs.Fields("Name").Value)) & "<br>")
+        sb.Append("<p>Project: " & System.Net.WebUtility.HtmlEncode(SafeCStr(FirstValue(WorkingDatabase, "SELECT Name FROM Project WHERE ID=?", iProjID))) & "<br>")
         sb.Append("Submittal level: " & SubmitLevelName(iSubmitLevel) & "</p>")
-        rs.Close()
 
-        cmd.CommandText = "SELECT m.ID, m.Name, m.MeasureTypeID, m.SavedKWh FROM Measure m, ProjectMeasure pm " & _
-                          "WHERE m.ID = pm.MeasureID AND pm.ProjectID=? ORDER BY m.ID"
-        rs = cmd.Execute(, New Object() {iProjID})
+        rs = ExecuteParams(WorkingDatabase, "SELECT m.ID, m.Name, m.MeasureTypeID, m.SavedKWh FROM Measure m, ProjectMeasure pm " & _
+                           "WHERE m.ID = pm.MeasureID AND pm.ProjectID=? ORDER BY m.ID", iProjID)
         sb.Append("<table><tr><th>Measure</th><th>Type</th><th>Annual kWh Saved</th><th>Incentive</th><th>Simple Payback (years)</th></tr>")
         Do While Not rs.EOF
             iMeas = rs("ID").Value

@@ -90,7 +90,7 @@ Module Utils
                     getSubmittalFile = .FileName
                     Exit Do
                 Else
-                    MsgBox("Your disk requires an additional " & Format((c_REQ_DISK_SPACE - loadResult) / 1024, "") & "k to generate a submittal.  Either insert a new disk, select a new destination, or erase files.", _
+                    MsgBox("Your disk requires an additional " & Format((c_REQ_DISK_SPACE - loadResult), "") & "k to generate a submittal.  Either insert a new disk, select a new destination, or erase files.", _
                                 MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "SPC2009")
                 End If
 

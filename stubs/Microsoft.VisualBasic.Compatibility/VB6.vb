@@ -10,7 +10,7 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
         End Function
 
         Public Function CopyArray(ByVal arr As Array) As Array
-            Return arr.Clone()
+            Return If(arr Is Nothing, Nothing, arr.Clone())
         End Function
 
         Public Function Format(ByVal Expression As Object, Optional ByVal Style As String = "") As String

@@ -157,6 +157,7 @@ Public Class MeasureTests
     <Fact>
     Public Sub CalculatorMeasuresAndCalcMethodList()
         FreshStart()
+        Assert.Null(CalcMeasureToStrArr())
         Final2009.Execute("INSERT INTO Measure (ID, Name, MeasureTypeID) VALUES (1, 'Lamps', 1), (2, 'Measure', 2), (3, ' ', 3), (4, 'Chiller', 16)")
         Final2009.Execute("INSERT INTO ProjectMeasure (ProjectID, MeasureID) VALUES (0, 1), (0, 2), (0, 3), (0, 4)")
         Assert.Equal("Lamps - Lighting|Chiller - Chiller VSD", Join(CalcMeasureToStrArr(), "|"))

@@ -132,7 +132,7 @@ L1:
     End Function
 
     ''' <summary>
-    ''' The accepted names are "Calculated (SPC)", "M&amp;V not required", "Measured" and "M&amp;V
+    ''' The accepted names are "Calculated (SPC)", "Calculated", "M&amp;V not required", "Measured" and "M&amp;V
     ''' required". Any other text gives APPROACH_UNKNOWN.
     ''' </summary>
     Public Function ApproachName2ID(ByRef sApproach As String) As Approach
@@ -142,7 +142,7 @@ L1:
         'inside the forms.  When you changed the project year,
         'you couldn't add a measure.  "Calculated (SPC)" and
         'measured "(SPC)" work for both SPC 2003 and the next versions.
-        If sApproach = "Calculated (SPC)" Or sApproach = "M&V not required" Then
+        If sApproach = "Calculated (SPC)" Or sApproach = "Calculated" Or sApproach = "M&V not required" Then
             ApproachName2ID = Approach.APPROACH_CALCULATED
         ElseIf sApproach = "Measured" Or sApproach = "M&V required" Then
             ApproachName2ID = Approach.APPROACH_MEASURED
@@ -419,10 +419,10 @@ L1:
         i = 0
         sType = ""
         Do While Not rsTemp.EOF
-            ReDim Preserve sMeas(i)
             ' Rows named "Measure" or with a blank name are skipped.
             If Trim(rsTemp.Fields("Name").Value) <> "Measure" And _
                Trim(rsTemp.Fields("Name").Value) <> "" Then
+                ReDim Preserve sMeas(i)
 
                 sType = rsTemp.Fields("Name").Value & " - " & MeasureTypeIDToStr(rsTemp.Fields("MeasureTypeID").Value)
                 sMeas(i) = sType
@@ -749,7 +749,7 @@ L1:
             End Select
 
 
-            If bIncludeCustom And (MeasType <> 9) Then
+            If bIncludeCustom And (MeasType <> 9) And Not ctrl.Items.Contains(CalcMethodID2Name(CalcMethod.METHOD_GENERAL)) Then
                 ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_GENERAL))
             End If
         Else
@@ -2544,16 +2544,18 @@ L1:
 
     Public Function DownloadFile(ByVal URL As String, Optional ByVal TimeoutSeconds As Integer = 5) As String
         Dim RawContent As String
+        Dim objResponse As Net.WebResponse = Nothing
         Try
             Dim objHttp As Net.WebRequest = Net.WebRequest.Create(URL)
             ' The timeout is given in seconds and converted to milliseconds: 5 gives 5000.
             objHttp.Timeout = TimeoutSeconds * 1000
-            Dim objResponse As Net.WebResponse = objHttp.GetResponse
+            objResponse = objHttp.GetResponse
             Dim stream As New System.IO.StreamReader(objResponse.GetResponseStream(), System.Text.Encoding.GetEncoding("utf-8"))
             RawContent = stream.ReadToEnd
             If Not (objResponse Is Nothing) Then objResponse.Close()
         Catch
             ' Any failure returns "", which cannot be told apart from an empty response.
+            If Not (objResponse Is Nothing) Then objResponse.Close()
             RawContent = ""
         End Try
         Return RawContent
@@ -2563,6 +2565,8 @@ L1:
     Public Function DownloadFile2(ByVal URL As String, ByVal DestFile As String, Optional ByVal TimeoutSeconds As Integer = 5) As Boolean
         Dim buf(1024) As Byte
         Dim sRead As Integer
+        Dim objResponse As Net.WebResponse = Nothing
+        Dim targetStream As System.IO.FileStream = Nothing
         Try
             Dim objHttp As Net.WebRequest = Net.WebRequest.Create(URL)
             ' A negative timeout becomes -1, which WebRequest treats as no timeout.
@@ -2571,9 +2575,9 @@ L1:
             Else
                 objHttp.Timeout = TimeoutSeconds * 1000
             End If
-            Dim objResponse As Net.WebResponse = objHttp.GetResponse
+            objResponse = objHttp.GetResponse
             Dim sourceStream As System.IO.Stream = objResponse.GetResponseStream()
-            Dim targetStream As System.IO.FileStream = New System.IO.FileStream(DestFile, System.IO.FileMode.Create, System.IO.FileAccess.Write)
+            targetStream = New System.IO.FileStream(DestFile, System.IO.FileMode.Create, System.IO.FileAccess.Write)
             ' At most 1024 bytes are read per call, until Read returns 0 at the end of the stream.
             sRead = sourceStream.Read(buf, 0, 1024)
 
@@ -2588,6 +2592,8 @@ L1:
             DownloadFile2 = True
         Catch
             ' Any exception, whether in the request or while writing the file, returns False.
+            If Not (targetStream Is Nothing) Then targetStream.Close()
+            If Not (objResponse Is Nothing) Then objResponse.Close()
             DownloadFile2 = False
         End Try
 

@@ -35,6 +35,7 @@ Public Class MeasureTests
         Assert.Equal("Measured", ApproachID2Name(Approach.APPROACH_MEASURED))
         Assert.Equal(Approach.APPROACH_MEASURED, ApproachName2ID("Measured"))
         Assert.Equal(Approach.APPROACH_CALCULATED, ApproachName2ID("Calculated (SPC)"))
+        Assert.Equal(Approach.APPROACH_CALCULATED, ApproachName2ID(ApproachStrArr()(0)))
         iProjectYear = 2009
         Assert.Equal("M&V not required|M&V required", Join(ApproachStrArr(), "|"))
         For Each a As Approach In New Approach() {Approach.APPROACH_CALCULATED, Approach.APPROACH_MEASURED}

@@ -211,30 +211,30 @@ Public Module GlobalVars
 
     ' Define colors
     Public FormBackColor() As System.Drawing.Color = _
-    {System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(7, Byte), Integer), CType(CType(121, Byte), Integer), CType(CType(141, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(238, Byte), Integer), CType(CType(225, Byte), Integer), CType(CType(193, Byte), Integer))}
+    {System.Drawing.Color.FromArgb(255, 192, 255, 255), _
+     System.Drawing.Color.FromArgb(255, 7, 121, 141), _
+     System.Drawing.Color.FromArgb(255, 192, 255, 255), _
+     System.Drawing.Color.FromArgb(255, 238, 225, 193)}
     Public LabelBackColor() As System.Drawing.Color = _
-    {System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(7, Byte), Integer), CType(CType(121, Byte), Integer), CType(CType(141, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(238, Byte), Integer), CType(CType(225, Byte), Integer), CType(CType(193, Byte), Integer))}
+    {System.Drawing.Color.FromArgb(255, 192, 255, 255), _
+     System.Drawing.Color.FromArgb(255, 7, 121, 141), _
+     System.Drawing.Color.FromArgb(255, 192, 255, 255), _
+     System.Drawing.Color.FromArgb(255, 238, 225, 193)}
     Public LabelForeColor() As System.Drawing.Color = _
-    {System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))}
+    {System.Drawing.Color.FromArgb(255, 0, 0, 0), _
+     System.Drawing.Color.FromArgb(255, 255, 255, 255), _
+     System.Drawing.Color.FromArgb(255, 0, 0, 0), _
+     System.Drawing.Color.FromArgb(255, 0, 0, 0)}
     Public LabelResultBackColor() As System.Drawing.Color = _
-    {System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(189, Byte), Integer), CType(CType(187, Byte), Integer), CType(CType(133, Byte), Integer))}
+    {System.Drawing.Color.FromArgb(255, 224, 224, 224), _
+     System.Drawing.Color.FromArgb(255, 224, 224, 224), _
+     System.Drawing.Color.FromArgb(255, 224, 224, 224), _
+     System.Drawing.Color.FromArgb(255, 189, 187, 133)}
     Public HeaderFooterBackColor() As System.Drawing.Color = _
-    {System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(192, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(182, Byte), Integer), CType(CType(25, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(192, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(173, Byte), Integer), CType(CType(149, Byte), Integer), CType(CType(0, Byte), Integer))}
+    {System.Drawing.Color.FromArgb(255, 0, 192, 192), _
+     System.Drawing.Color.FromArgb(255, 255, 182, 25), _
+     System.Drawing.Color.FromArgb(255, 0, 192, 192), _
+     System.Drawing.Color.FromArgb(255, 173, 149, 0)}
     Public LogoResourceName() As String = _
     {"SPC2009.SpcLogo DEFAULT.png", _
      "SPC2009.SpcLogo JALNORIA.png", _
@@ -248,15 +248,15 @@ Public Module GlobalVars
      "SPC2009.ALMELOR Logo.gif", _
      "SPC2009.BELRAVEL Logo.png"}
     Public ButtonBackColor() As System.Drawing.Color = _
-    {System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(192, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(182, Byte), Integer), CType(CType(25, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(192, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(173, Byte), Integer), CType(CType(149, Byte), Integer), CType(CType(0, Byte), Integer))}
+    {System.Drawing.Color.FromArgb(255, 192, 192, 192), _
+     System.Drawing.Color.FromArgb(255, 255, 182, 25), _
+     System.Drawing.Color.FromArgb(255, 192, 192, 192), _
+     System.Drawing.Color.FromArgb(255, 173, 149, 0)}
     Public ButtonHoverColor() As System.Drawing.Color = _
-    {System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(253, Byte), Integer), CType(CType(207, Byte), Integer), CType(CType(107, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer)), _
-     System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(216, Byte), Integer), CType(CType(188, Byte), Integer), CType(CType(0, Byte), Integer))}
+    {System.Drawing.Color.FromArgb(255, 224, 224, 224), _
+     System.Drawing.Color.FromArgb(255, 253, 207, 107), _
+     System.Drawing.Color.FromArgb(255, 224, 224, 224), _
+     System.Drawing.Color.FromArgb(255, 216, 188, 0)}
 
     ' Only the window placement types may be read back from the database
     Private NotInheritable Class PlacementBinder
@@ -308,7 +308,6 @@ Public Module GlobalVars
     Private Function Base64ToObject(ByVal x As String) As Object
         Dim stream As New MemoryStream()
         Dim formatter As New BinaryFormatter()
-        Dim converter As New ASCIIEncoding()
         Dim writer As New BinaryWriter(stream)
         Dim o As Object = Nothing
         formatter.Binder = New PlacementBinder()
@@ -316,7 +315,7 @@ Public Module GlobalVars
             stream.SetLength(0)
             writer.Write(Convert.FromBase64String(x))
             writer.Flush()
-            stream.Seek(0, 0)
+            stream.Seek(0, SeekOrigin.Begin)
             o = formatter.Deserialize(stream)
         Catch ex As Exception
         End Try
@@ -326,7 +325,6 @@ Public Module GlobalVars
     Private Function XMLToObject(ByVal x As String) As Object
         Dim stream As New MemoryStream()
         Dim formatter As New SoapFormatter()
-        Dim converter As New ASCIIEncoding()
         Dim writer As TextWriter = New StreamWriter(stream)
         XMLToObject = Nothing
 
@@ -334,7 +332,7 @@ Public Module GlobalVars
             stream.SetLength(0)
             writer.Write(x)
             writer.Flush()
-            stream.Seek(0, 0)
+            stream.Seek(0, SeekOrigin.Begin)
             XMLToObject = formatter.Deserialize(stream)
         Catch ex As Exception
         End Try

@@ -2184,11 +2184,7 @@ L1:
     End Function
 
     Public Function ProgramSubmittalAddress() As String
-        Dim s As String
-
-        s = "<b>Example Power Company<br> Business Incentives and Services<br> P.O. Box 100<br> Springfield, CA 90000<br> Fax: 555-010-0100<br><br> Questions? 555-010-0199</b>"
-
-        ProgramSubmittalAddress = s
+        ProgramSubmittalAddress = "<b>Example Power Company<br> Business Incentives and Services<br> P.O. Box 100<br> Springfield, CA 90000<br> Fax: 555-010-0100<br><br> Questions? 555-010-0199</b>"
     End Function
 
     Public Sub LoadStateList(ByRef ctrl As ComboBox)

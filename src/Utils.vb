@@ -22,11 +22,6 @@ Module Utils
     Public Const S_OK As Short = 0
     Public Const RPC_S_UUID_NO_ADDRESS As Short = 1739
     Public Const RPC_S_UUID_LOCAL_ONLY As Short = 1824
-    ''' <summary>
-    ''' System menu command ID for Close, disabled by DisableCloseBox together with MF_BYCOMMAND and
-    ''' MF_DISABLED.
-    ''' </summary>
-    Private Const SC_CLOSE As Integer = 61536
     Private Const MF_BYCOMMAND As Integer = 0
     Private Const MF_DISABLED As Integer = 2
     Private Declare Function SetWindowLong Lib "user32" Alias "SetWindowLongA" (ByVal hwnd As Integer, ByVal nIndex As Integer, ByVal dwNewLong As Integer) As Integer
@@ -449,12 +444,12 @@ L1:
 
         Select Case CalcMethod
             Case CalcMethod.METHOD_CALC_SAVINGS
-                sList.Add(MeasureTypeIDToStr(1))
-                sList.Add(MeasureTypeIDToStr(11))
-                sList.Add(MeasureTypeIDToStr(2))
-                sList.Add(MeasureTypeIDToStr(3))
-                sList.Add(MeasureTypeIDToStr(8))
-                sList.Add(MeasureTypeIDToStr(0))
+                sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_LIGHTING))
+                sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_LIGHTING_CONTROL))
+                sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_HVAC))
+                sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_VSD))
+                sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_AIR_COMP))
+                sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_GENERAL))
 
 
                 'Measure Types for Measured Savings - Detailed Methods
@@ -463,107 +458,107 @@ L1:
                 ' 2005 onward.
                 If AppType = ApplicationType.NORMAL_SPC Or AppType = ApplicationType.ENERGY_CALCULATOR Or AppType = ApplicationType.JALNORIA_DR Then
                     If (iProjectYear < 2003) Then
-                        sList.Add(MeasureTypeIDToStr(1))
-                        sList.Add(MeasureTypeIDToStr(11))
-                        sList.Add(MeasureTypeIDToStr(2))
-                        sList.Add(MeasureTypeIDToStr(9))
-                        sList.Add(MeasureTypeIDToStr(3))
-                        sList.Add(MeasureTypeIDToStr(8))
-                        sList.Add(MeasureTypeIDToStr(10))
-                        sList.Add(MeasureTypeIDToStr(6))
-                        sList.Add(MeasureTypeIDToStr(7))
-                        sList.Add(MeasureTypeIDToStr(5))
-                        sList.Add(MeasureTypeIDToStr(4))
-                        sList.Add(MeasureTypeIDToStr(0))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_LIGHTING))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_LIGHTING_CONTROL))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_HVAC))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_ECONO_CYCLE))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_VSD))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_AIR_COMP))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_DAIRY_PUMP))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_INJ_MOLD))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_MOTOR))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_PVSD))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_BOILER))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_GENERAL))
 
                     ElseIf iProjectYear < 2004 Then
-                        sList.Add(MeasureTypeIDToStr(1))
-                        sList.Add(MeasureTypeIDToStr(11))
-                        sList.Add(MeasureTypeIDToStr(2))
-                        sList.Add(MeasureTypeIDToStr(9))
-                        sList.Add(MeasureTypeIDToStr(12))
-                        sList.Add(MeasureTypeIDToStr(3))
-                        sList.Add(MeasureTypeIDToStr(8))
-                        sList.Add(MeasureTypeIDToStr(10))
-                        sList.Add(MeasureTypeIDToStr(6))
-                        sList.Add(MeasureTypeIDToStr(7))
-                        sList.Add(MeasureTypeIDToStr(5))
-                        sList.Add(MeasureTypeIDToStr(4))
-                        sList.Add(MeasureTypeIDToStr(0))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_LIGHTING))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_LIGHTING_CONTROL))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_HVAC))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_ECONO_CYCLE))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_COOLROOF))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_VSD))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_AIR_COMP))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_DAIRY_PUMP))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_INJ_MOLD))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_MOTOR))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_PVSD))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_BOILER))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_GENERAL))
 
                     ElseIf iProjectYear < 2005 Then
-                        sList.Add(MeasureTypeIDToStr(1))
-                        sList.Add(MeasureTypeIDToStr(11))
-                        sList.Add(MeasureTypeIDToStr(2))
-                        sList.Add(MeasureTypeIDToStr(9))
-                        sList.Add(MeasureTypeIDToStr(16))
-                        sList.Add(MeasureTypeIDToStr(3))
-                        sList.Add(MeasureTypeIDToStr(17))
-                        sList.Add(MeasureTypeIDToStr(18))
-                        sList.Add(MeasureTypeIDToStr(5))
-                        sList.Add(MeasureTypeIDToStr(7))
-                        sList.Add(MeasureTypeIDToStr(8))
-                        sList.Add(MeasureTypeIDToStr(19))
-                        sList.Add(MeasureTypeIDToStr(6))
-                        sList.Add(MeasureTypeIDToStr(20))
-                        sList.Add(MeasureTypeIDToStr(10))
-                        sList.Add(MeasureTypeIDToStr(21))
-                        sList.Add(MeasureTypeIDToStr(22))
-                        sList.Add(MeasureTypeIDToStr(23))
-                        sList.Add(MeasureTypeIDToStr(4))
-                        sList.Add(MeasureTypeIDToStr(24))
-                        sList.Add(MeasureTypeIDToStr(13))
-                        sList.Add(MeasureTypeIDToStr(14))
-                        sList.Add(MeasureTypeIDToStr(27))
-                        sList.Add(MeasureTypeIDToStr(0))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_LIGHTING))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_LIGHTING_CONTROL))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_HVAC))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_ECONO_CYCLE))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_CHILLER_VSD))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_VSD))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_DEMAND_CONTROL_VENT))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_GARAGE_CO_SENSOR))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_PVSD))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_MOTOR))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_AIR_COMP))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_WET_CLEANING))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_INJ_MOLD))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_PULSE_COOLING))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_DAIRY_PUMP))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_DRIP_IRRIGATION))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_PUMP_OFF_CONTROL))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_WASTEWATER_RETRO))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_BOILER))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_THERMAL_OXIDIZER))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_FOOD_SVC))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_REFRIGERATION))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_PROCESS_CHILLER))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_GENERAL))
 
 
                     Else
                         ' In 2005 and later, BELRAVEL and JALNORIA_DR each add one extra type at
                         ' the top of the list.
-                        If Util = Utility.BELRAVEL Then sList.Add(MeasureTypeIDToStr(31))
+                        If Util = Utility.BELRAVEL Then sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_BELRAVEL_PEAK_LIGHTING))
                         If (AppType = ApplicationType.JALNORIA_DR) Then
-                            sList.Add(MeasureTypeIDToStr(32))
+                            sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_JALNORIA_DEMAND_RESPONSE))
                         End If
 
-                        sList.Add(MeasureTypeIDToStr(1))
-                        sList.Add(MeasureTypeIDToStr(11))
-                        sList.Add(MeasureTypeIDToStr(2))
-                        sList.Add(MeasureTypeIDToStr(27))
-                        sList.Add(MeasureTypeIDToStr(12))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_LIGHTING))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_LIGHTING_CONTROL))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_HVAC))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_PROCESS_CHILLER))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_COOLROOF))
 
-                        sList.Add(MeasureTypeIDToStr(9))
-                        sList.Add(MeasureTypeIDToStr(29))
-                        sList.Add(MeasureTypeIDToStr(16))
-                        sList.Add(MeasureTypeIDToStr(3))
-                        sList.Add(MeasureTypeIDToStr(17))
-                        sList.Add(MeasureTypeIDToStr(18))
-                        sList.Add(MeasureTypeIDToStr(5))
-                        sList.Add(MeasureTypeIDToStr(7))
-                        sList.Add(MeasureTypeIDToStr(8))
-                        sList.Add(MeasureTypeIDToStr(19))
-                        sList.Add(MeasureTypeIDToStr(6))
-                        sList.Add(MeasureTypeIDToStr(20))
-                        sList.Add(MeasureTypeIDToStr(30))
-                        sList.Add(MeasureTypeIDToStr(28))
-                        sList.Add(MeasureTypeIDToStr(10))
-                        sList.Add(MeasureTypeIDToStr(21))
-                        sList.Add(MeasureTypeIDToStr(22))
-                        sList.Add(MeasureTypeIDToStr(23))
-                        sList.Add(MeasureTypeIDToStr(4))
-                        sList.Add(MeasureTypeIDToStr(24))
-                        sList.Add(MeasureTypeIDToStr(13))
-                        sList.Add(MeasureTypeIDToStr(14))
-                        sList.Add(MeasureTypeIDToStr(35))
-                        sList.Add(MeasureTypeIDToStr(36))
-                        sList.Add(MeasureTypeIDToStr(37))
-                        sList.Add(MeasureTypeIDToStr(53))
-                        sList.Add(MeasureTypeIDToStr(0))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_ECONO_CYCLE))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_COOLING_TOWER_VSD))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_CHILLER_VSD))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_VSD))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_DEMAND_CONTROL_VENT))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_GARAGE_CO_SENSOR))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_PVSD))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_MOTOR))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_AIR_COMP))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_WET_CLEANING))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_INJ_MOLD))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_PULSE_COOLING))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_RAPID_CLOSE_DOORS))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_REFRIGERATED_TANK))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_DAIRY_PUMP))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_DRIP_IRRIGATION))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_PUMP_OFF_CONTROL))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_WASTEWATER_RETRO))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_BOILER))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_THERMAL_OXIDIZER))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_FOOD_SVC))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_REFRIGERATION))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_STEAM_TRAP))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_LOW_SHGC_WINDOWS))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_PUMPING_SYSTEM))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_FAN_SYSTEM))
+                        sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_GENERAL))
                     End If
                     'BELRAVEL Peak Lighting Project
                 ElseIf AppType = ApplicationType.BELRAVEL_PEAK_LIGHTING Then
-                    ' BELRAVEL peak lighting projects offer only measure type 31.
-                    sList.Add(MeasureTypeIDToStr(31))
+                    ' BELRAVEL peak lighting projects offer only the peak lighting measure type.
+                    sList.Add(MeasureTypeIDToStr(MeasureType.TYPE_BELRAVEL_PEAK_LIGHTING))
                 End If
 
 
@@ -589,46 +584,46 @@ L1:
         ' The current text is kept so the same method can be reselected after the list is rebuilt.
         sItem = ctrl.Text
         ctrl.Items.Clear()
-        ' Three branches: 2001 uses numeric measure type codes, 2004 and later use MeasureType
-        ' values, and every other year falls to the last branch.
+        ' Three branches: 2001, 2004 and later, and every other year, which falls to the last
+        ' branch.
         If iProjectYear = 2001 Then
             Select Case MeasType
-                Case 0
+                Case MeasureType.TYPE_GENERAL
                     'No items to be set
 
-                Case 1
+                Case MeasureType.TYPE_LIGHTING
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_CALC_SAVINGS))
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
 
-                Case 2
+                Case MeasureType.TYPE_HVAC
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_CALC_SAVINGS))
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
 
 
-                Case 3
+                Case MeasureType.TYPE_VSD
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_CALC_SAVINGS))
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
 
-                Case 4
+                Case MeasureType.TYPE_BOILER
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
-                Case 5
+                Case MeasureType.TYPE_PVSD
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
-                Case 6
+                Case MeasureType.TYPE_INJ_MOLD
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
-                Case 7
+                Case MeasureType.TYPE_MOTOR
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
-                Case 8
+                Case MeasureType.TYPE_AIR_COMP
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_CALC_SAVINGS))
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
 
-                Case 9
+                Case MeasureType.TYPE_ECONO_CYCLE
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
-                Case 10
+                Case MeasureType.TYPE_DAIRY_PUMP
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
             End Select
 
-            ' Measure type 9 never gets the engineering calculations entry.
-            If bIncludeCustom And (MeasType <> 9) Then
+            ' Economizer measures never get the engineering calculations entry.
+            If bIncludeCustom And (MeasType <> MeasureType.TYPE_ECONO_CYCLE) Then
                 ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_GENERAL))
             End If
 
@@ -749,46 +744,46 @@ L1:
             End Select
 
 
-            If bIncludeCustom And (MeasType <> 9) And Not ctrl.Items.Contains(CalcMethodID2Name(CalcMethod.METHOD_GENERAL)) Then
+            If bIncludeCustom And (MeasType <> MeasureType.TYPE_ECONO_CYCLE) And Not ctrl.Items.Contains(CalcMethodID2Name(CalcMethod.METHOD_GENERAL)) Then
                 ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_GENERAL))
             End If
         Else
             ' Years before 2004 other than 2001 reach this branch. Here only measured savings is
             ' listed per type.
             Select Case MeasType
-                Case 0
+                Case MeasureType.TYPE_GENERAL
                     'No items to be set
 
-                Case 1
+                Case MeasureType.TYPE_LIGHTING
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
-                Case 11
+                Case MeasureType.TYPE_LIGHTING_CONTROL
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
-                Case 2
+                Case MeasureType.TYPE_HVAC
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
-                Case 3
+                Case MeasureType.TYPE_VSD
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
-                Case 4
+                Case MeasureType.TYPE_BOILER
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
-                Case 5
+                Case MeasureType.TYPE_PVSD
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
-                Case 6
+                Case MeasureType.TYPE_INJ_MOLD
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
-                Case 7
+                Case MeasureType.TYPE_MOTOR
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
-                Case 8
+                Case MeasureType.TYPE_AIR_COMP
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
-                Case 9
+                Case MeasureType.TYPE_ECONO_CYCLE
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
-                Case 10
+                Case MeasureType.TYPE_DAIRY_PUMP
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
-                Case 12
+                Case MeasureType.TYPE_COOLROOF
                     ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_MEASURED_SAVINGS))
                 Case Else
 
             End Select
 
 
-            If bIncludeCustom And (MeasType <> 9) Then
+            If bIncludeCustom And (MeasType <> MeasureType.TYPE_ECONO_CYCLE) Then
                 ctrl.Items.Add(CalcMethodID2Name(CalcMethod.METHOD_GENERAL))
             End If
         End If
@@ -2813,14 +2808,14 @@ L1:
         If AppType <> ApplicationType.JALNORIA_DR Then
             ' ArrayList.Remove does nothing when the name is absent, so these removals are safe
             ' for any query result. Measure type 32 is kept only for JALNORIA_DR.
-            sList.Remove(MeasureTypeIDToStr(32))
+            sList.Remove(MeasureTypeIDToStr(MeasureType.TYPE_JALNORIA_DEMAND_RESPONSE))
         End If
 
         ' Without bBELRAVELSuper, BELRAVEL loses measure types 51, 52 and 45.
         If Util = Utility.BELRAVEL And Not bBELRAVELSuper Then
-            sList.Remove(MeasureTypeIDToStr(51))
-            sList.Remove(MeasureTypeIDToStr(52))
-            sList.Remove(MeasureTypeIDToStr(45))
+            sList.Remove(MeasureTypeIDToStr(MeasureType.TYPE_HVAC_SPLIT_AC_ENGAGE))
+            sList.Remove(MeasureTypeIDToStr(MeasureType.TYPE_HVAC_SPLIT_HP_ENGAGE))
+            sList.Remove(MeasureTypeIDToStr(MeasureType.TYPE_HVAC_SPLIT_WSHP_ENGAGE))
         End If
 
         MeasureNamesToStrArr = sList.ToArray(GetType(String))
@@ -3022,9 +3017,10 @@ L1:
         End If
         RS.Close()
 
-        ' The check applies only to boiler application 3 with positive output and building size.
+        ' The check applies only to space heat boiler replacement with positive output and building
+        ' size.
         ' Total output is per-boiler output times the number of boilers.
-        If boilerApplication = 3 And fBoilerOutput > 0.0# And iBuildingSize > 0 Then
+        If boilerApplication = GlobalVars.BoilerApplication.REPLACE_SPACE_HEAT_BOILER And fBoilerOutput > 0.0# And iBuildingSize > 0 Then
             fBoilerOutputPerSqFt = fBoilerOutput / iBuildingSize
 
             ' Below 10 Btu/hr per sq ft triggers the warning. For example, 2 × 40,000 Btu/hr over

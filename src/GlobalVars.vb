@@ -167,7 +167,7 @@ Public Module GlobalVars
     Public sDBDir As String
     Public sTemplateDir As String
     Public sManualDir As String
-    Public sEngangeDir As String
+    Public sEngageDir As String
     Public sEngageProcDir As String
     Public sDocDir As String
     Public sUpdateDir As String
@@ -387,7 +387,7 @@ Public Module GlobalVars
         sManualDir = sBaseDir & "Manual" & GlobalVars.c_SPC_YEAR & "\"
         ' Unlike the other folders, this path has no trailing backslash, so one must be added
         ' before appending a file name.
-        sEngangeDir = sBaseDir & "Engage_SPC"
+        sEngageDir = sBaseDir & "Engage_SPC"
         sReportDir = sBaseDir & "Reports" & GlobalVars.c_SPC_YEAR & "\"
 
         ' A blank setting or "default" in any letter case gives CommonDocuments plus SPC\SPC2009\,
@@ -539,9 +539,9 @@ Public Module GlobalVars
         IsDBDiff = False
 
         'Get the major, minor and build versions of each database
-        GetDbVersion(DbConnWorking, iMajor1, iMinor1, iBuild1)
+        GetDBVersion(DbConnWorking, iMajor1, iMinor1, iBuild1)
 
-        GetDbVersion(dbConnBlank, iMajor2, iMinor2, iBuild2)
+        GetDBVersion(dbConnBlank, iMajor2, iMinor2, iBuild2)
 
         'If the versions differ then update the database.
         If iMajor1 <> iMajor2 Or _
@@ -621,7 +621,7 @@ Public Module GlobalVars
     Public Sub UpdateMessages(ByRef SrcConn As ADODB.Connection, ByRef DestConn As ADODB.Connection)
         On Error Resume Next
         Dim rsMessageList As ADODB.Recordset
-        Dim AnIntRef As Integer
+        Dim iMessageID As Integer
 
         'DELETE Existing, then Copy over from source
         DestConn.Execute("DELETE * FROM Messages WHERE ID <= 4")
@@ -631,9 +631,9 @@ Public Module GlobalVars
 
         'Walk through list of messages and copy...
         Do While Not rsMessageList.EOF
-            AnIntRef = CInt(rsMessageList("ID").Value)
-            Call ImpCopyTable("Messages", AnIntRef, SrcConn, DestConn, 0, False, "", "ID", False)
-            rsMessageList("ID").Value = AnIntRef
+            iMessageID = CInt(rsMessageList("ID").Value)
+            Call ImpCopyTable("Messages", iMessageID, SrcConn, DestConn, 0, False, "", "ID", False)
+            rsMessageList("ID").Value = iMessageID
             rsMessageList.MoveNext()
         Loop
 
@@ -679,7 +679,7 @@ Public Module GlobalVars
     ''' until Initialize is called.
     ''' </summary>
     Public Structure LightingInfo
-        Public MeasureType_Renamed As Short
+        Public MeasureType As Short
         Public ControlType As Short
         Public AreaDesc As String
         Public UsageGroup As String

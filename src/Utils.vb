@@ -25,7 +25,7 @@ Module Utils
     Private Const MF_BYCOMMAND As Integer = 0
     Private Const MF_DISABLED As Integer = 2
     Private Declare Function SetWindowLong Lib "user32" Alias "SetWindowLongA" (ByVal hwnd As Integer, ByVal nIndex As Integer, ByVal dwNewLong As Integer) As Integer
-    Private Declare Function apiDiskFreeSpace Lib "kernel32" Alias "GetDiskFreeSpaceA" (ByVal lpRootPathName As String, ByRef lpSectorsPerCluster As Integer, ByRef lpBytesPerSector As Integer, ByRef lpNumberOfFreeClusters As Integer, ByRef lpTtoalNumberOfClusters As Integer) As Integer
+    Private Declare Function apiDiskFreeSpace Lib "kernel32" Alias "GetDiskFreeSpaceA" (ByVal lpRootPathName As String, ByRef lpSectorsPerCluster As Integer, ByRef lpBytesPerSector As Integer, ByRef lpNumberOfFreeClusters As Integer, ByRef lpTotalNumberOfClusters As Integer) As Integer
     Private Declare Function GetSystemMenu Lib "user32" (ByVal hwnd As Integer, ByVal bRevert As Integer) As Integer
     Private Declare Function EnableMenuItem Lib "user32" (ByVal hMenu As Integer, ByVal wIDEnableItem As Integer, ByVal wEnable As Integer) As Integer
 
@@ -41,23 +41,23 @@ Module Utils
     ''' Takes a single drive letter without colon or backslash, such as "C".
     ''' </summary>
     Public Function getDiskSpaceRemaining(ByVal sDriveChar As String) As Double
-        Dim sectorpercluster, secpersector, freeclusters, totalclusters As Integer
+        Dim sectorpercluster, bytespersector, freeclusters, totalclusters As Integer
         Dim sDrive As String
-        Dim mbRemain As Double
-        Dim bytesRemain As Double
+        Dim freeKiloClusters As Double
+        Dim kbRemain As Double
         getDiskSpaceRemaining = 0
         sDrive = sDriveChar & ":\"
 
         ' Returns 0 when the API call fails, for example for a drive that does not exist.
-        If apiDiskFreeSpace(sDrive, sectorpercluster, secpersector, freeclusters, totalclusters) <> 0 Then
+        If apiDiskFreeSpace(sDrive, sectorpercluster, bytespersector, freeclusters, totalclusters) <> 0 Then
             ' Dividing free clusters by 1024 and then multiplying by bytes per cluster gives free
             ' space in kilobytes. For example, 2048 clusters of 8 sectors of 512 bytes gives 2 ×
             ' 4096 = 8192 KB.
-            mbRemain = freeclusters / 1024
-            bytesRemain = mbRemain * (sectorpercluster * secpersector)
+            freeKiloClusters = freeclusters / 1024
+            kbRemain = freeKiloClusters * (sectorpercluster * bytespersector)
         End If
 
-        getDiskSpaceRemaining = bytesRemain
+        getDiskSpaceRemaining = kbRemain
 
     End Function
 
@@ -67,7 +67,7 @@ Module Utils
     ''' </summary>
     Public Function getSubmittalFile(ByRef sDefaultFN As String) As String
         On Error GoTo L1
-        Dim loadResult As Double
+        Dim dSpaceRemaining As Double
 
 
         With frmStartScreen.DefInstance.SaveFileDialog1
@@ -79,13 +79,13 @@ Module Utils
             Do While .ShowDialog() = System.Windows.Forms.DialogResult.OK
 
                 ' The first character of the chosen path is taken as the drive letter.
-                loadResult = getDiskSpaceRemaining(Left(.FileName, 1))
-                If (loadResult >= c_REQ_DISK_SPACE) Then
+                dSpaceRemaining = getDiskSpaceRemaining(Left(.FileName, 1))
+                If (dSpaceRemaining >= c_REQ_DISK_SPACE) Then
 
                     getSubmittalFile = .FileName
                     Exit Do
                 Else
-                    MsgBox("Your disk requires an additional " & Format((c_REQ_DISK_SPACE - loadResult), "") & "k to generate a submittal.  Either insert a new disk, select a new destination, or erase files.", _
+                    MsgBox("Your disk requires an additional " & Format((c_REQ_DISK_SPACE - dSpaceRemaining), "") & "k to generate a submittal.  Either insert a new disk, select a new destination, or erase files.", _
                                 MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "SPC2009")
                 End If
 
@@ -1048,35 +1048,35 @@ L1:
 
 
     Public Function MakeNewGUID() As String
-        Dim sTemp() As Byte
-        ReDim sTemp(16)
+        Dim guidBytes() As Byte
+        ReDim guidBytes(16)
         Dim x As Integer
         Dim i As Short
         ' The first array element is passed so the API fills 16 bytes starting there. That puts
         ' the GUID in elements 1 through 16, and element 0 is never used.
-        x = CoCreateGuid(sTemp(1))
+        x = CoCreateGuid(guidBytes(1))
         MakeNewGUID = ""
         ' Bytes are written in memory order, grouped 4-2-2-2-6 to give the 8-4-4-4-12 hex layout.
         ' The first three groups therefore appear byte-reversed compared with Guid.ToString for
         ' the same value, so the two text forms must not be compared or mixed.
         For i = 1 To 4
-            MakeNewGUID = MakeNewGUID & Byte2Hex(sTemp(i))
+            MakeNewGUID = MakeNewGUID & Byte2Hex(guidBytes(i))
         Next i
         MakeNewGUID = MakeNewGUID & "-"
         For i = 5 To 6
-            MakeNewGUID = MakeNewGUID & Byte2Hex(sTemp(i))
+            MakeNewGUID = MakeNewGUID & Byte2Hex(guidBytes(i))
         Next i
         MakeNewGUID = MakeNewGUID & "-"
         For i = 7 To 8
-            MakeNewGUID = MakeNewGUID & Byte2Hex(sTemp(i))
+            MakeNewGUID = MakeNewGUID & Byte2Hex(guidBytes(i))
         Next i
         MakeNewGUID = MakeNewGUID & "-"
         For i = 9 To 10
-            MakeNewGUID = MakeNewGUID & Byte2Hex(sTemp(i))
+            MakeNewGUID = MakeNewGUID & Byte2Hex(guidBytes(i))
         Next i
         MakeNewGUID = MakeNewGUID & "-"
         For i = 11 To 16
-            MakeNewGUID = MakeNewGUID & Byte2Hex(sTemp(i))
+            MakeNewGUID = MakeNewGUID & Byte2Hex(guidBytes(i))
         Next i
 
     End Function
@@ -1181,11 +1181,11 @@ L1:
     ''' Selects the first item whose text matches exactly. With no match, the selection is left at
     ''' -1.
     ''' </summary>
-    Public Sub SelMatchingItem(ByRef ctrl As ComboBox, ByRef val_Renamed As String)
+    Public Sub SelMatchingItem(ByRef ctrl As ComboBox, ByRef sValue As String)
         Dim i As Short
         ctrl.SelectedIndex = -1
         For i = 0 To ctrl.Items.Count - 1
-            If VB6.GetItemString(ctrl, i) = val_Renamed Then
+            If VB6.GetItemString(ctrl, i) = sValue Then
                 ctrl.SelectedIndex = i
                 Exit For
             End If
@@ -1884,39 +1884,39 @@ L1:
     ''' </summary>
     Public Function SafeMaxDateTime(ByVal Type As DateTimeType, ByRef InputVal As Object) As Boolean        ' this function will verify errors and assign the maximum limit to a value when the inputed values are over the maximum limit
         Dim errdesc As String
-        Dim date1 As Integer
+        Dim iValue As Integer
 
         On Error Resume Next
         If TypeOf InputVal Is Field Then
-            date1 = CType(InputVal, ADODB.Field).Value
+            iValue = CType(InputVal, ADODB.Field).Value
         Else
-            date1 = InputVal
+            iValue = InputVal
         End If
 
         SafeMaxDateTime = True
         If Err.Number = 0 Then
             Select Case Type
                 Case DateTimeType.HOURPERDAY
-                    If date1 > 24 Then
+                    If iValue > 24 Then
                         errdesc = "Invalid input, number of Hours/Day can't be greater than 24"
                         InputVal = 24
                         SafeMaxDateTime = False
                     End If
                 Case DateTimeType.DAYPERWEEK
-                    If date1 > 7 Then
+                    If iValue > 7 Then
                         errdesc = "Invalid input, number of Day/Week can't be greater than 7"
                         InputVal = 7
                         SafeMaxDateTime = False
                     End If
                 Case DateTimeType.HOURPERYEAR
                     ' 8760 is 365 × 24, the hours in a non-leap year.
-                    If date1 > 8760 Then
+                    If iValue > 8760 Then
                         errdesc = "Invalid input, number of Hour/Year can't be greater than 8760"
                         InputVal = 8760
                         SafeMaxDateTime = False
                     End If
                 Case DateTimeType.WEEKPERYEAR
-                    If date1 > 52 Then
+                    If iValue > 52 Then
                         errdesc = "Invalid input, number of Week/Year can't be greater than 52"
                         InputVal = 52
                         SafeMaxDateTime = False
@@ -2159,21 +2159,21 @@ L1:
             If programType = "SPC" Then
                 CurrentProgramName = "Standard Performance Contract Program " & iProjectYear
             Else
-                Dim iProgName As String
+                Dim sProgName As String
                 Dim sSep As String
                 Dim sCategory As String
 
-                iProgName = LookupStringField("Name", "IncentiveProgram", "ID=" & iDefaultIncentiveProgram)
+                sProgName = LookupStringField("Name", "IncentiveProgram", "ID=" & iDefaultIncentiveProgram)
 
                 sSep = " - "
                 If programType = "COMMUNITY" Then
                     sCategory = LookupStringField("Category", "IncentiveProgram", "ID=" & iDefaultIncentiveProgram)
-                    If String.Compare(iProgName, sCategory, True) <> 0 Then
+                    If String.Compare(sProgName, sCategory, True) <> 0 Then
                         sSep = " - " & sCategory & " - "
                     End If
                 End If
                 ' There is no special case for other programs
-                CurrentProgramName = "Energy Efficiency Program" & sSep & iProgName
+                CurrentProgramName = "Energy Efficiency Program" & sSep & sProgName
             End If
         End If
     End Function
@@ -2867,13 +2867,13 @@ L1:
         End If
     End Function
 
-    Private ctft(,) As Object = {{CoolingTowerFanType.NONE, "None"}, _
+    Private TowerFanTypeTable(,) As Object = {{CoolingTowerFanType.NONE, "None"}, _
                                  {CoolingTowerFanType.AXIAL, "Axial"}, _
                                  {CoolingTowerFanType.PROPELLER, "Propeller"}, _
                                  {CoolingTowerFanType.CENTRIFUGAL, "Centrifugal"}, _
                                  {CoolingTowerFanType.SQUIRREL_CAGE, "Squirrel Cage"}}
 
-    Private TowerFanTypeStrings As BidirHashtable = New BidirHashtable(ctft)
+    Private TowerFanTypeStrings As BidirHashtable = New BidirHashtable(TowerFanTypeTable)
 
     ''' <summary>
     ''' An unknown fan type gives the "None" text.
@@ -3054,17 +3054,17 @@ L1:
 
     Public Function CalculateSimplePayback(ByVal measureID As Integer) As Double
 
-        Dim iMeas As Integer
+        Dim iProjectID As Integer
         Dim dRate As Double
 
         ' The electric rate is looked up from the project that owns the measure.
-        iMeas = LookupIntegerField("ProjectID", "ProjectMeasure", "MeasureID=" & measureID)
-        dRate = getElectricRate(iMeas)
-        Dim sAnnual As Double
+        iProjectID = LookupIntegerField("ProjectID", "ProjectMeasure", "MeasureID=" & measureID)
+        dRate = getElectricRate(iProjectID)
+        Dim dSavedKWh As Double
         ' A missing SavedKWh value defaults to 1.0. Annual savings are kWh times the project's
         ' electric rate; for example, 50000 × 0.12 = 6000 per year.
-        sAnnual = LookupFloatField("SavedKWh", "Measure", "ID=" & measureID, 1.0#)
-        Dim dGrossAnnualSave As Double = sAnnual * dRate
+        dSavedKWh = LookupFloatField("SavedKWh", "Measure", "ID=" & measureID, 1.0#)
+        Dim dGrossAnnualSave As Double = dSavedKWh * dRate
         Dim dGrossPayBack As Double = getMeasureIncentive(measureID) - getMeasureCostAdjustment(measureID)
 
         If dGrossAnnualSave > 0.0# Then

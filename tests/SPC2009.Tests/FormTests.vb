@@ -37,7 +37,7 @@ Public Class TestEntryForm
 End Class
 
 ''' <summary>
-''' Jobs that rest on the forms and form helpers (issue 6).
+''' Jobs that rest on the forms and form helpers.
 ''' </summary>
 Public Class FormTests
 

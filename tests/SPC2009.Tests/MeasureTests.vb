@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs that rest on the measure and lookup members (issue 5).
+''' Jobs that rest on the measure and lookup members.
 ''' </summary>
 Public Class MeasureTests
 

@@ -139,7 +139,7 @@ Public Module GlobalVars
     Public iPromptCenterY As Short
     Public Const WM_CLOSE As Integer = &H10
     Public Const WM_SYSCOMMAND As Integer = &H112
-    Public Const SC_CLOSE As Integer = &HF090
+    Public Const SC_CLOSE As Integer = &HF060
 
     Private m_Modified As Boolean = False
     ''' <summary>
